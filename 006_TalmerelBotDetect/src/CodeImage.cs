@@ -6,6 +6,7 @@ using System.Drawing.Imaging;
 using System.Security.Cryptography;
 using System.Text;
 using System.Web;
+using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.Caching;
 using System.Reflection;

@@ -1,3 +1,4 @@
+using System;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 namespace Talmerel.BotDetect
@@ -43,6 +44,13 @@ namespace Talmerel.BotDetect
 			WarpMode WP       = WarpMode.Perspective;
 			myGP.Warp(destPoints , textGraphicsPath.GetBounds() , new Matrix() , WP);
 			TxtGraphics.DrawPath(new Pen(Color.Blue, 3) , myGP);
+
+			//draw the text over the lines
+			StringFormat strFormat = new StringFormat();
+			strFormat.Alignment = strFormat.LineAlignment = StringAlignment.Center;
+			Font textFont = new Font(FontFamily.GenericMonospace , Math.Min(txtSpaceArea.Height / 2 , txtSpaceArea.Width / text.Length) , FontStyle.Bold , GraphicsUnit.Pixel);
+			TxtGraphics.DrawString(text , textFont , Brushes.Black , txtSpaceArea , strFormat);
+			textFont.Dispose();
 
 			TxtGraphics.Dispose();
 		}
