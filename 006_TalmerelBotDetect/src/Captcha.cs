@@ -1,4 +1,6 @@
 using System;
+using System.Drawing;
+using System.Web.Caching;
 using System.Web.UI;
 using DrawingImageFormat = System.Drawing.Imaging.ImageFormat;
 namespace Talmerel.BotDetect
@@ -10,10 +12,13 @@ namespace Talmerel.BotDetect
 	public class Captcha : CodeImage, ICaptcha
 	{
 		#region Constructors and Ininializers
+		const string KeySettings      = "TalmerelViewStateSettings";
+		const string KeySoundEnabled  = "TalmerelViewStateSoundEnabled";
+		const string KeyReloadEnabled = "TalmerelViewStateReloadEnabled";
+
 		private static readonly DrawingImageFormat[] Formats = {DrawingImageFormat.Jpeg , DrawingImageFormat.Gif , DrawingImageFormat.Png , DrawingImageFormat.Bmp};
 
-		private bool _soundEnabled;
-		private bool _reloadEnabled;
+		private string _soundID;
 		#endregion
 
 		#region Events
@@ -33,16 +38,22 @@ namespace Talmerel.BotDetect
 			set {Format = Formats[(int)value];}
 		}
 
+		/// <summary>
+		/// Shows a link that plays the code as sound
+		/// </summary>
 		public bool SoundEnabled
 		{
-			get {return _soundEnabled;}
-			set {_soundEnabled = value;}
+			get {return ViewState[KeySoundEnabled] != null && (bool)ViewState[KeySoundEnabled];}
+			set {ViewState[KeySoundEnabled] = value;}
 		}
 
+		/// <summary>
+		/// Shows a button that brings a new code and image
+		/// </summary>
 		public bool ReloadEnabled
 		{
-			get {return _reloadEnabled;}
-			set {_reloadEnabled = value;}
+			get {return ViewState[KeyReloadEnabled] != null && (bool)ViewState[KeyReloadEnabled];}
+			set {ViewState[KeyReloadEnabled] = value;}
 		}
 		#endregion
 
@@ -52,6 +63,44 @@ namespace Talmerel.BotDetect
 			if(PreDrawCaptchaImage != null)
 				PreDrawCaptchaImage(this , EventArgs.Empty);
 			base.OnPreRender(e);
+
+			if(SoundEnabled)
+			{
+				_soundID = Guid.NewGuid().ToString();
+				this.Page.Cache.Add(_soundID , new SoundGenerator(_code).Sound , null , DateTime.Now.AddMinutes(20) , TimeSpan.Zero , CacheItemPriority.High , null);
+			}
+		}
+
+		protected override void Render(HtmlTextWriter output)
+		{
+			base.Render(output);
+			if(_soundID != null)
+				output.Write("<a href=\"TalmerelCaptchaImage.aspx?imageID={0}&amp;imageType=wav\">Play sound</a>" , _soundID);
+			if(ReloadEnabled)
+				output.Write("<input type=\"submit\" name=\"{0}\" value=\"Reload\" />" , UniqueID);
+		}
+
+		/// <summary>
+		/// Settings kept by CodeImage last across postbacks
+		/// </summary>
+		protected override void LoadViewState(object savedState)
+		{
+			base.LoadViewState(savedState);
+			object[] settings = (object[])ViewState[KeySettings];
+			if(settings != null)
+			{
+				CodeType    = (CodeTypeEnum)settings[0];
+				CodeLength  = (int)settings[1];
+				TextStyle   = (TextStyleEnum)settings[2];
+				ImageSize   = (Size)settings[3];
+				ImageFormat = (ImageFormatEnum)settings[4];
+			}
+		}
+
+		protected override object SaveViewState()
+		{
+			ViewState[KeySettings] = new object[]{CodeType , CodeLength , TextStyle , ImageSize , ImageFormat};
+			return base.SaveViewState();
 		}
 		#endregion
 	}

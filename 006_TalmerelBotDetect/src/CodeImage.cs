@@ -29,6 +29,7 @@ namespace Talmerel.BotDetect
 		private CodeTypeEnum _codeType    = CodeTypeEnum.AlphaNumeric;
         private int _codeLength           = 5;
 		private TextStyleEnum _textStyle  = TextStyleEnum.Chess;
+		internal string _code;
 
 		#endregion
 
@@ -119,6 +120,7 @@ namespace Talmerel.BotDetect
 
 			//Code banerini oluştur
 			string StrCode = GenerateRandomCode();
+			_code = StrCode;
 
 			string hashedCode = CalculateHash(StrCode);
 			ViewState[KeyCode] = hashedCode;
@@ -183,7 +185,7 @@ namespace Talmerel.BotDetect
 			{
 				context.Response.Clear();
 				string imgType  = context.Request.QueryString["imageType"];
-				context.Response.ContentType = "image/" + imgType;
+				context.Response.ContentType = (imgType == "wav") ? "audio/wav" : "image/" + imgType;
 				string imgID    = context.Request.QueryString["imageID"];
 
 				object newImg = context.Cache.Get(imgID);
