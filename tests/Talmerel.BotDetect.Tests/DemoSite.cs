@@ -38,6 +38,7 @@ namespace Talmerel.BotDetect.Tests
 			{
 				try { Get(""); return; }
 				catch(AggregateException) when (attempt < 120) { Thread.Sleep(500); }
+				catch { Dispose(); throw; }
 			}
 		}
 

@@ -35,6 +35,9 @@ Public NotInheritable Class DemoSite
                 Return
             Catch ex As AggregateException When attempt < 120
                 Threading.Thread.Sleep(500)
+            Catch
+                Dispose()
+                Throw
             End Try
         Next
     End Sub
