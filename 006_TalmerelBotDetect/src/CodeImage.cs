@@ -86,7 +86,8 @@ namespace Talmerel.BotDetect
 		public bool Validate(string code)
 		{
 			string hashedCode = CalculateHash(code);
-			string VSHashedCode = (string)ViewState[KeyCode];
+			//the code's hash stays on the server and serves one try
+			string VSHashedCode = (string)this.Page.Cache.Remove(KeyCode + ViewState[KeyImageID]);
 			if(hashedCode == VSHashedCode)
 				return true;
 			else
@@ -123,11 +124,11 @@ namespace Talmerel.BotDetect
 			_code = StrCode;
 
 			string hashedCode = CalculateHash(StrCode);
-			ViewState[KeyCode] = hashedCode;
 
 			ImageGenerator imgBuilder = new ImageGenerator(StrCode , this.TextStyle , _imageSize);
 			MemoryStream memStream = new MemoryStream();
 			imgBuilder.Image.Save(memStream, _format);
+			imgBuilder.Image.Dispose();
 
 			Guid imgGUID = System.Guid.NewGuid();
 			try
@@ -141,6 +142,7 @@ namespace Talmerel.BotDetect
 			}
 
 			ViewState[KeyImageID] = imgGUID.ToString();
+			this.Page.Cache.Add(KeyCode + imgGUID , hashedCode , null , DateTime.Now.AddMinutes(20) , TimeSpan.Zero , CacheItemPriority.High , null);
 		}
 		#endregion
 

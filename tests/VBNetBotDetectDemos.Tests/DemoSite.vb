@@ -64,28 +64,6 @@ Public NotInheritable Class DemoSite
         Return WebUtility.HtmlDecode(Regex.Match(page, "TalmerelCaptchaImage\.aspx\?[^""]*").Value)
     End Function
 
-    ''' <summary>
-    ''' The numeric code whose hash the page's view state holds, found among all codes of that length.
-    ''' </summary>
-    Public Shared Function FindNumericCode(ByVal page As String, ByVal length As Integer) As String
-        Dim viewState As String = Encoding.ASCII.GetString(Convert.FromBase64String( _
-            Regex.Match(page, "name=""__VIEWSTATE"" id=""__VIEWSTATE"" value=""([^""]*)""").Groups(1).Value))
-        Using sha As New Security.Cryptography.SHA256Managed()
-            For n As Integer = 0 To CInt(9 ^ length) - 1
-                Dim code As String = ""
-                Dim rest As Integer = n
-                For i As Integer = 1 To length
-                    code &= CStr(rest Mod 9 + 1)
-                    rest \= 9
-                Next
-                If viewState.Contains(Convert.ToBase64String(sha.ComputeHash(Encoding.ASCII.GetBytes(code)))) Then
-                    Return code
-                End If
-            Next
-        End Using
-        Return Nothing
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", "-TERM " & _serve.Id).WaitForExit()
         _serve.WaitForExit(20000)
