@@ -13,6 +13,16 @@ Public NotInheritable Class RandomizationHelper
     Private Shared ReadOnly _rand As New Random()
 
     ''' <summary>
+    ''' Random is not thread-safe and concurrent requests draw images at the same time, so every
+    ''' draw from the shared generator holds its lock.
+    ''' </summary>
+    Private Shared Function NextRandom(ByVal minValue As Integer, ByVal maxValue As Integer) As Integer
+        SyncLock _rand
+            Return _rand.Next(minValue, maxValue)
+        End SyncLock
+    End Function
+
+    ''' <summary>
     ''' Only shared members are used, so the constructor is private and no instance can be created.
     ''' </summary>
     Private Sub New()
@@ -87,16 +97,16 @@ Public NotInheritable Class RandomizationHelper
         ' values. Passing Nothing explicitly makes Length throw.
         If 0 = usedValues.Length Then
             Dim values = [Enum].GetValues(GetType(CodeTypeEnum))
-            Dim valueIndex As Integer = _rand.Next(values.Length)
+            Dim valueIndex As Integer = NextRandom(0, values.Length)
             selectedValue = CType(valueIndex, CodeTypeEnum)
         Else
             ' A single value is returned as given, without drawing a random number.
             If 1 = usedValues.Length Then
                 selectedValue = usedValues(0)
             Else
-                ' Next(n) returns 0 to n-1, so every entry can be picked. A value listed twice is
-                ' picked twice as often.
-                Dim valueIndex As Integer = _rand.Next(usedValues.Length)
+                ' NextRandom(0, n) returns 0 to n-1, so every entry can be picked. A value listed
+                ' twice is picked twice as often.
+                Dim valueIndex As Integer = NextRandom(0, usedValues.Length)
                 selectedValue = usedValues(valueIndex)
             End If
         End If
@@ -124,9 +134,9 @@ Public NotInheritable Class RandomizationHelper
             min = MinCodeLength
         End If
 
-        ' The upper bound of Next is exclusive, hence max + 1. For example, (4, 6) yields 4, 5 or
-        ' 6.
-        Return _rand.Next(min, max + 1)
+        ' The upper bound of NextRandom is exclusive, hence max + 1. For example, (4, 6) yields 4,
+        ' 5 or 6.
+        Return NextRandom(min, max + 1)
 
     End Function
 
@@ -142,13 +152,13 @@ Public NotInheritable Class RandomizationHelper
 
         If 0 = usedValues.Length Then
             Dim values = [Enum].GetValues(GetType(ImageFormatEnum))
-            Dim valueIndex As Integer = _rand.Next(values.Length)
+            Dim valueIndex As Integer = NextRandom(0, values.Length)
             selectedValue = CType(valueIndex, ImageFormatEnum)
         Else
             If 1 = usedValues.Length Then
                 selectedValue = usedValues(0)
             Else
-                Dim valueIndex As Integer = _rand.Next(usedValues.Length)
+                Dim valueIndex As Integer = NextRandom(0, usedValues.Length)
                 selectedValue = usedValues(valueIndex)
             End If
         End If
@@ -196,7 +206,7 @@ Public NotInheritable Class RandomizationHelper
         End If
 
         ' Both bounds are inclusive, so the width can equal maxSize.Width.
-        Dim width As Integer = _rand.Next(minSize.Width, maxSize.Width + 1)
+        Dim width As Integer = NextRandom(minSize.Width, maxSize.Width + 1)
 
         If maxSize.Height > MaxImageSize.Height OrElse _
             maxSize.Height < MinImageSize.Height Then
@@ -208,7 +218,7 @@ Public NotInheritable Class RandomizationHelper
             minSize.Height = MinImageSize.Height
         End If
 
-        Dim height As Integer = _rand.Next(minSize.Height, maxSize.Height + 1)
+        Dim height As Integer = NextRandom(minSize.Height, maxSize.Height + 1)
 
         Return New Size(width, height)
     End Function
@@ -225,13 +235,13 @@ Public NotInheritable Class RandomizationHelper
 
         If 0 = usedValues.Length Then
             Dim values = [Enum].GetValues(GetType(TextStyleEnum))
-            Dim valueIndex As Integer = _rand.Next(values.Length)
+            Dim valueIndex As Integer = NextRandom(0, values.Length)
             selectedValue = CType(valueIndex, TextStyleEnum)
         Else
             If 1 = usedValues.Length Then
                 selectedValue = usedValues(0)
             Else
-                Dim valueIndex As Integer = _rand.Next(usedValues.Length)
+                Dim valueIndex As Integer = NextRandom(0, usedValues.Length)
                 selectedValue = usedValues(valueIndex)
             End If
         End If

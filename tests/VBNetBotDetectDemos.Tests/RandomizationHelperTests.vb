@@ -22,6 +22,25 @@ Public Class RandomizationHelperTests
     End Sub
 
     <Fact>
+    Public Sub ConcurrentCallsKeepTheGeneratorRandom()
+        Dim threads As New List(Of Threading.Thread)
+        For t As Integer = 1 To 8
+            threads.Add(New Threading.Thread(Sub()
+                                                 For i As Integer = 1 To 10000000
+                                                     RandomizationHelper.GetRandomCodeLength(1, 15)
+                                                 Next
+                                             End Sub))
+            threads.Last().Start()
+        Next
+        threads.ForEach(Sub(thread) thread.Join())
+        Dim seen As New HashSet(Of Integer)
+        For i As Integer = 1 To 100
+            seen.Add(RandomizationHelper.GetRandomCodeLength(1, 15))
+        Next
+        Assert.True(seen.Count > 1)
+    End Sub
+
+    <Fact>
     Public Sub SingleValueIsReturnedAsGiven()
         Assert.Equal(CodeTypeEnum.Alpha, RandomizationHelper.GetRandomCodeType(CodeTypeEnum.Alpha))
         Assert.Equal(TextStyleEnum.Grid, RandomizationHelper.GetRandomTextStyle(TextStyleEnum.Grid))
