@@ -58,7 +58,8 @@ namespace Talmerel.BotDetect.Troubleshooting
 
         public void Dispose() 
         {
-            // nothing to dispose
+            // leave the AppDomain-wide event, so that a disposed instance logs no more
+            AppDomain.CurrentDomain.UnhandledException -= new UnhandledExceptionEventHandler(OnUnhandledException);
         }
 
 

@@ -28,10 +28,11 @@ namespace Talmerel.BotDetect
 
 			SizeF textSize;
 			float fontSize = (drawingRectangle.Height + 1);
-			Font font;
+			Font font = null;
 			do
 			{
 				fontSize--;
+				if(font != null) font.Dispose();
 				font = new Font("Courier New" , fontSize , FontStyle.Bold);
 				textSize = textDestination.MeasureString(text , font);
 			}while(textSize.Width > drawingRectangle.Width);
@@ -51,6 +52,7 @@ namespace Talmerel.BotDetect
 			middleGridGraphics.FillRectangle(middleGridHatchBrush , destinationRectangle);
 
 			//draw shadow text in middle Bitmap
+			middleGridHatchBrush.Dispose();
 			middleGridHatchBrush = new HatchBrush(HatchStyle.SmallConfetti , Color.Black , Color.Black);
 			middleGridGraphics.DrawString(text , font , middleGridHatchBrush , drawingRectangle , format);
 
@@ -59,6 +61,7 @@ namespace Talmerel.BotDetect
 
 			//draw Chess Grid on Text Destination Bitmap
 			textDestination = Graphics.FromImage(textDestinationBitmap);
+			middleGridHatchBrush.Dispose();
 			middleGridHatchBrush = new HatchBrush(HatchStyle.SmallConfetti , Color.White , Color.White);
 			textDestination.FillRectangle(middleGridHatchBrush , destinationRectangle);
 
@@ -71,7 +74,10 @@ namespace Talmerel.BotDetect
 					textDestination.DrawImage(middleGridImage , (x*gridSize) , (y*gridSize) , sourceRectangle , GraphicsUnit.Pixel);
 				}
 			font.Dispose();
+			format.Dispose();
 			middleGridHatchBrush.Dispose();
+			middleGridGraphics.Dispose();
+			middleGridImage.Dispose();
 			textDestination.Dispose();
 		}
 		#endregion

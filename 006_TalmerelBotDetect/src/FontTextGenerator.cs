@@ -30,10 +30,11 @@ namespace Talmerel.BotDetect
 			RectangleF destRect = new RectangleF(0 , 0 , textDestination.Width , textDestination.Height);
 
 			float fontSize = destRect.Height * 0.7f + 1;
-			Font textFont;
+			Font textFont = null;
 			do
 			{
 				fontSize--;
+				if(textFont != null) textFont.Dispose();
 				textFont = new Font(_fontFamily , fontSize , FontStyle.Bold , GraphicsUnit.Pixel);
 			}while(fontSize > 2 && TxtGraphics.MeasureString(text , textFont).Width > destRect.Width);
 
@@ -43,6 +44,7 @@ namespace Talmerel.BotDetect
 			TxtGraphics.DrawString(text , textFont , Brushes.Black , destRect , strFormat);
 
 			textFont.Dispose();
+			strFormat.Dispose();
 			TxtGraphics.Dispose();
 		}
 		#endregion

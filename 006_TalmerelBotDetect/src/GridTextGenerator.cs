@@ -22,10 +22,11 @@ namespace Talmerel.BotDetect
 			SizeF TxtSize;
 			float TextFontPixSize = destRect.Height + 1;
 			TextFontPixSize = (TextFontPixSize / 1.2f);
-			Font textFont;
+			Font textFont = null;
 			do
 			{
 				TextFontPixSize--;
+				if(textFont != null) textFont.Dispose();
 				textFont = new Font ("Courier New" , TextFontPixSize , FontStyle.Bold);
 				TxtSize = TxtGraphics.MeasureString (text , textFont);
 			}while(TxtSize.Width > destRect.Width);
@@ -34,6 +35,7 @@ namespace Talmerel.BotDetect
 			strFormat.Alignment = StringAlignment.Center;
 			strFormat.LineAlignment = StringAlignment.Center;
 
+			hb.Dispose();
 			hb = new HatchBrush(HatchStyle.SmallConfetti, Color.Black, Color.Black);
 			TxtGraphics.DrawString (text ,textFont  , hb , drawingRect , strFormat);
 
@@ -48,6 +50,8 @@ namespace Talmerel.BotDetect
 				TxtGraphics.DrawLine(gridPen , i*destRect.Width/gridXSize , 0 , i*destRect.Width/gridXSize , destRect.Height);
 
 			textFont.Dispose();
+			strFormat.Dispose();
+			gridPen.Dispose();
 			hb.Dispose();
 			TxtGraphics.Dispose();
 		}

@@ -28,7 +28,7 @@ namespace Talmerel.BotDetect
 			GraphicsPath textGraphicsPath = new GraphicsPath();
 			PointF[] destPoints = new PointF[4];
 			destPoints[0]       = new PointF(000 , 000);
-			destPoints[1]       = new PointF(000 , 220);
+			destPoints[1]       = new PointF(220 , 000);
 			destPoints[2]       = new PointF(000 , 200);
 			destPoints[3]       = new PointF(200 , 200);	
 			
@@ -42,8 +42,14 @@ namespace Talmerel.BotDetect
 
 			GraphicsPath myGP = (GraphicsPath)textGraphicsPath.Clone();
 			WarpMode WP       = WarpMode.Perspective;
-			myGP.Warp(destPoints , textGraphicsPath.GetBounds() , new Matrix() , WP);
-			TxtGraphics.DrawPath(new Pen(Color.Blue, 3) , myGP);
+			Matrix warpMatrix = new Matrix();
+			myGP.Warp(destPoints , textGraphicsPath.GetBounds() , warpMatrix , WP);
+			Pen gridPen = new Pen(Color.Blue, 3);
+			TxtGraphics.DrawPath(gridPen , myGP);
+			gridPen.Dispose();
+			warpMatrix.Dispose();
+			myGP.Dispose();
+			textGraphicsPath.Dispose();
 
 			//draw the text over the lines
 			StringFormat strFormat = new StringFormat();
@@ -51,6 +57,7 @@ namespace Talmerel.BotDetect
 			Font textFont = new Font(FontFamily.GenericMonospace , Math.Min(txtSpaceArea.Height / 2 , txtSpaceArea.Width / text.Length) , FontStyle.Bold , GraphicsUnit.Pixel);
 			TxtGraphics.DrawString(text , textFont , Brushes.Black , txtSpaceArea , strFormat);
 			textFont.Dispose();
+			strFormat.Dispose();
 
 			TxtGraphics.Dispose();
 		}
