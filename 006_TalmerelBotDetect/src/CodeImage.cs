@@ -87,8 +87,8 @@ namespace Talmerel.BotDetect
 		{
 			string hashedCode = CalculateHash(code);
 			//the code's hash stays on the server and serves one try
-			string VSHashedCode = (string)this.Page.Cache.Remove(KeyCode + ViewState[KeyImageID]);
-			if(hashedCode == VSHashedCode)
+			string storedHashedCode = (string)this.Page.Cache.Remove(KeyCode + ViewState[KeyImageID]);
+			if(hashedCode == storedHashedCode)
 				return true;
 			else
 				return false;

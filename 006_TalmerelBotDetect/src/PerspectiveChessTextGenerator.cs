@@ -24,7 +24,7 @@ namespace Talmerel.BotDetect
 			txtSpaceArea = destRect;
 
 			float textLettersWidth = txtSpaceArea.Width / text.Length;
-			float textLetterHeigth = txtSpaceArea.Height / text.Length;
+			float textLetterHeight = txtSpaceArea.Height / text.Length;
 			GraphicsPath textGraphicsPath = new GraphicsPath();
 			PointF[] destPoints = new PointF[4];
 			destPoints[0]       = new PointF(000 , 000);
@@ -35,20 +35,19 @@ namespace Talmerel.BotDetect
 			for(i=0; i < text.Length + 1; i++)
 			{
 				textGraphicsPath.StartFigure();
-				textGraphicsPath.AddLine(0 , i * textLetterHeigth , txtSpaceArea.Width , i * textLetterHeigth);
+				textGraphicsPath.AddLine(0 , i * textLetterHeight , txtSpaceArea.Width , i * textLetterHeight);
 				textGraphicsPath.StartFigure();
 				textGraphicsPath.AddLine(i * textLettersWidth , 0 , i * textLettersWidth , txtSpaceArea.Bottom);
 			}
 
-			GraphicsPath myGP = (GraphicsPath)textGraphicsPath.Clone();
-			WarpMode WP       = WarpMode.Perspective;
+			GraphicsPath warpedPath = (GraphicsPath)textGraphicsPath.Clone();
 			Matrix warpMatrix = new Matrix();
-			myGP.Warp(destPoints , textGraphicsPath.GetBounds() , warpMatrix , WP);
+			warpedPath.Warp(destPoints , textGraphicsPath.GetBounds() , warpMatrix , WarpMode.Perspective);
 			Pen gridPen = new Pen(Color.Blue, 3);
-			TxtGraphics.DrawPath(gridPen , myGP);
+			TxtGraphics.DrawPath(gridPen , warpedPath);
 			gridPen.Dispose();
 			warpMatrix.Dispose();
-			myGP.Dispose();
+			warpedPath.Dispose();
 			textGraphicsPath.Dispose();
 
 			//draw the text over the lines
