@@ -94,11 +94,10 @@ namespace Talmerel.BotDetect.Troubleshooting
                     sb.Append("null");
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 // Any exception raised while appending is swallowed here, so the caller still gets
                 // the builder with whatever was appended before the failure.
-                string message = ex.Message.Trim();
             }
 
             return sb;
