@@ -91,7 +91,7 @@ Public NotInheritable Class RandomizationHelper
     Public Shared Function GetRandomCodeType(ByVal ParamArray usedValues As CodeTypeEnum()) _
                            As CodeTypeEnum
 
-        Dim selectedValue = CodeTypeEnum.AlphaNumeric
+        Dim selectedValue = DefaultCodeType
 
         ' Calling with no arguments gives an empty array, so the choice is made from all enum
         ' values. Passing Nothing explicitly makes Length throw.
