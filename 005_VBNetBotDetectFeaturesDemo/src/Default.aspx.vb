@@ -129,12 +129,9 @@ Public Class _Default
     MessageIncorrectLabel.Visible = False
 
     SampleCaptcha.CodeLength = Integer.Parse(CodeLengthTextBox.Text)
-    Dim codeType As Object = System.Enum.Parse(GetType(CodeTypeEnum), CodeTypeDropDown.SelectedValue)
-    SampleCaptcha.CodeType = CType(codeType, CodeTypeEnum)
-    Dim textStyle As Object = System.Enum.Parse(GetType(TextStyleEnum), TextStyleDropDown.SelectedValue)
-    SampleCaptcha.TextStyle = CType(textStyle, TextStyleEnum)
-    Dim imageFormat As Object = System.Enum.Parse(GetType(ImageFormatEnum), ImageFormatDropDown.SelectedValue)
-    SampleCaptcha.ImageFormat = CType(imageFormat, ImageFormatEnum)
+    SampleCaptcha.CodeType = CType(System.Enum.Parse(GetType(CodeTypeEnum), CodeTypeDropDown.SelectedValue), CodeTypeEnum)
+    SampleCaptcha.TextStyle = CType(System.Enum.Parse(GetType(TextStyleEnum), TextStyleDropDown.SelectedValue), TextStyleEnum)
+    SampleCaptcha.ImageFormat = CType(System.Enum.Parse(GetType(ImageFormatEnum), ImageFormatDropDown.SelectedValue), ImageFormatEnum)
     SampleCaptcha.ImageSize = New System.Drawing.Size( _
         Integer.Parse(WidthTextBox.Text), Integer.Parse(HeightTextBox.Text))
 
